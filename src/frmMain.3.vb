@@ -552,6 +552,7 @@ Partial Public Class frmMain
                 'Add a new instrument
                 Dim instrument = New Domain.Instrument With {.Name = sCode, .Code = sCode, .BookTypeID = 0, .Party1 = String.Empty, .Party2 = String.Empty}
                 DataController.Instruments.StoreInstrument(instrument)
+                iInstrumentID = GetInstIDByCode(conDest, sCode)
                 WriteLogEntry(sDocNumber & "> Instrument not found. Added new instrument using code " & sCode & " for the name and code fields.")
 
             End If

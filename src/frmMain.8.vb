@@ -50,7 +50,7 @@ Partial Public Class frmMain
             city = dr("City") & ""
             state = dr("State") & ""
 
-            If dr("Zip") IsNot Convert.DBNull Then
+            If dr("Zip") IsNot System.Convert.DBNull Then
                 ' Trim would fail on a DBNull value, so the null check must come before it.
                 zip = Trim(dr("Zip")) & ""
             Else
@@ -157,31 +157,31 @@ Partial Public Class frmMain
             ' GRec selects which party of the document receives this address.
             partyID = GetPartyID(conDest, DocID, grec)
 
-            If dr("Addr1") IsNot Convert.DBNull Then
+            If dr("Addr1") IsNot System.Convert.DBNull Then
                 address1 = Trim(dr("Addr1")) & ""
             Else
                 address1 = ""
             End If
 
-            If dr("Addr2") IsNot Convert.DBNull Then
+            If dr("Addr2") IsNot System.Convert.DBNull Then
                 address2 = Trim(dr("Addr2")) & ""
             Else
                 address2 = ""
             End If
 
-            If dr("City") IsNot Convert.DBNull Then
+            If dr("City") IsNot System.Convert.DBNull Then
                 city = Trim(dr("City")) & ""
             Else
                 city = ""
             End If
 
-            If dr("State") IsNot Convert.DBNull Then
+            If dr("State") IsNot System.Convert.DBNull Then
                 state = Trim(dr("State")) & ""
             Else
                 state = ""
             End If
 
-            If dr("Zip") IsNot Convert.DBNull Then
+            If dr("Zip") IsNot System.Convert.DBNull Then
                 zip = Trim(dr("Zip")) & ""
             Else
                 zip = ""
@@ -263,7 +263,7 @@ Partial Public Class frmMain
                 DocNumber = rtVal.ToString
             End If
 
-            If Not dr("RelatedDocNum") Is Convert.DBNull Then
+            If Not dr("RelatedDocNum") Is System.Convert.DBNull Then
                 relatedDocNumber = Trim(dr("RelatedDocNum")) & ""
                 If IsNumeric(relatedDocNumber) Then
                     rtVal = Val(relatedDocNumber & "")

@@ -290,6 +290,7 @@ Partial Public Class frmMain
 
 
         deptname = cboDepartments.Text
+        DeptID = GetDepartmentID(conDest, deptname)
 
         srcImagePath = txtSrcImages.Text
         If Not srcImagePath.EndsWith("\") Then
@@ -384,7 +385,7 @@ Partial Public Class frmMain
                 If CurInstID = 0 Then
                     ' The IMAGE ONLY instrument is created at most once and then reused for every
                     ' new document.
-                    sql = "INSERT INTO Instruments ([Name], [Code], [IsDocumentType], [Active], [CanRelease]) VALUES ('IMAGE ONLY', 'IMAGE', " & 1 & ", " & 1 & ", " & 0 & ")"
+                    sql = "INSERT INTO Instruments ([Name], [Code], [IsDocumentType], [Active], [CanRelease]) VALUES ('IMAGE ONLY', 'IMAGE ONLY', " & 1 & ", " & 1 & ", " & 0 & ")"
 
                     curCommand.CommandText = sql
                     curCommand.ExecuteNonQuery()

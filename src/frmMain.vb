@@ -34,6 +34,11 @@ Partial Public Class frmMain
     Friend WithEvents dlgFile As System.Windows.Forms.OpenFileDialog
     Friend WithEvents chkImages As System.Windows.Forms.CheckBox
 
+    ' Opened by Convert; WriteLogEntry writes through mLogWriter on top of it.
+    Private mLogFile As FileStream
+    ' When UpdateStatus last changed the status label.
+    Private p_dtLastStatus As Date
+
     Public Sub WriteLogEntry(ByVal msg As String)
         ' This needs Convert to have opened mLogFile first. Once the writer has been closed,
         ' CanWrite is false, so later messages go to the debug output instead of the log file.
@@ -130,19 +135,32 @@ Partial Public Class frmMain
         SaveSettings()
     End Sub
 
-    Private Sub btnSrcBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSrcBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSrcBrowse.Click
         If dlgFolder.ShowDialog() = DialogResult.OK Then
             txtSrcData.Text = dlgFolder.SelectedPath
         End If
     End Sub
 
-    Private Sub btnLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLog.Click
         If dlgFolder.ShowDialog() = DialogResult.OK Then
             txtLog.Text = dlgFolder.SelectedPath
         End If
     End Sub
 
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnImageBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImageBrowse.Click
+        If dlgFolder.ShowDialog() = DialogResult.OK Then
+            txtSrcImages.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    ' Only the file's name is kept: ACE_CONSTR joins it to the source folder.
+    Private Sub btnSrcFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSrcFile.Click
+        If dlgFile.ShowDialog() = DialogResult.OK Then
+            txtSrcDatabase.Text = Path.GetFileName(dlgFile.FileName)
+        End If
+    End Sub
+
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         LoadSettings()
 
         ' Departments are read from the destination database, so they are loaded only when a
@@ -189,6 +207,7 @@ Partial Public Class frmMain
         ' The source connection string template has [FilePath] and [Database] placeholders, which
         ' are filled with the folder and database from the form.
         sConnectionString = Replace(Replace(ACE_CONSTR, "[FilePath]", SrcFolder), "[Database]", SrcDatabase)
+        oOdbcConnection.ConnectionString = Replace(TEXT_CONSTR, "[FilePath]", SrcFolder)
         ConnectionClient = Replace(Replace(SQLCLIENT_CONSTR, "[database]", Database), "[server]", Server)
         oDestination = New SqlConnection(ConnectionClient)
         LogFolder = txtLog.Text
@@ -213,6 +232,7 @@ Partial Public Class frmMain
 
         oOleDbConnection.ConnectionString = sConnectionString
         oOleDbConnection.Open()
+        oOdbcConnection.Open()
 
         oDestination.Open()
 
@@ -286,6 +306,8 @@ Partial Public Class frmMain
         SetFormState(True)
         oOleDbConnection.Close()
         oOleDbConnection.Dispose()
+        oOdbcConnection.Close()
+        oOdbcConnection.Dispose()
         oDestination.Close()
         oDestination.Dispose()
     End Sub
