@@ -19,7 +19,7 @@ Public Module modConversion
     ''' Doubles single quotes so the text can sit inside a quoted SQL literal.
     ''' </summary>
     Public Function SqlSafe(ByVal text As String) As String
-        Return Replace(text & "", "'", "''")
+        Return (text & "").Replace("'", "''")
     End Function
 
     ''' <summary>
