@@ -24,15 +24,22 @@ Public Module modConversion
 
     ''' <summary>
     ''' Runs a query whose parameters are @p0, @p1 and so on, and returns the first column of the
-    ''' first row as an Integer, or 0 when there is none.
+    ''' first row, or Nothing when there is none.
     ''' </summary>
-    Private Function LookupID(ByVal con As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+    Private Function Lookup(ByVal con As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Object
         Using cmd As New SqlCommand(sql, con)
             For i As Integer = 0 To values.Length - 1
                 cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next
-            Return CInt(Val(cmd.ExecuteScalar() & ""))
+            Return cmd.ExecuteScalar()
         End Using
+    End Function
+
+    ''' <summary>
+    ''' The lookup's result as an Integer, or 0 when there is none.
+    ''' </summary>
+    Private Function LookupID(ByVal con As SqlConnection, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+        Return CInt(Val(Lookup(con, sql, values) & ""))
     End Function
 
     Public Function GetDepartmentID(ByVal con As SqlConnection, ByVal name As String) As Integer
@@ -97,12 +104,9 @@ Public Module modConversion
     ''' The document's RecordDateTime, or Nothing when the document is not found.
     ''' </summary>
     Public Function GetRecordDate(ByVal con As SqlConnection, ByVal docID As Integer) As Date
-        Using cmd As New SqlCommand("SELECT RecordDateTime FROM Documents WHERE DocID = @p0", con)
-            cmd.Parameters.AddWithValue("@p0", docID)
-            Dim value As Object = cmd.ExecuteScalar()
-            If value Is Nothing OrElse IsDBNull(value) Then Return Nothing
-            Return CDate(value)
-        End Using
+        Dim value As Object = Lookup(con, "SELECT RecordDateTime FROM Documents WHERE DocID = @p0", docID)
+        If value Is Nothing OrElse IsDBNull(value) Then Return Nothing
+        Return CDate(value)
     End Function
 
 End Module
