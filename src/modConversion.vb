@@ -13,7 +13,7 @@ Public Module modConversion
     ' separator is part of the template.
     Public Const ACE_CONSTR As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=[FilePath]\[Database];"
     ' The text exports in the source folder are read as tables, one file a table.
-    Public Const TEXT_CONSTR As String = "Driver={Microsoft Text Driver (*.txt; *.csv)};Dbq=[FilePath];Extensions=asc,csv,tab,txt;"
+    Public Const TEXT_CONSTR As String = "Driver={Microsoft Access Text Driver (*.txt, *.csv)};Dbq=[FilePath];Extensions=asc,csv,tab,txt;"
 
     ''' <summary>
     ''' Doubles single quotes so the text can sit inside a quoted SQL literal.

@@ -61,8 +61,11 @@ Namespace Global.ConversionStorage
     End Class
 
     Public Class InstrumentStore
+        ''' <summary>
+        ''' A converted instrument gets the flags of the IMAGE ONLY instrument that Convert inserts.
+        ''' </summary>
         Public Sub StoreInstrument(ByVal instrument As Domain.Instrument)
-            DataController.Insert("Instruments", {instrument})
+            DataController.Insert("Instruments", {instrument}, "IsDocumentType", 1, "Active", 1, "CanRelease", 0)
         End Sub
     End Class
 
