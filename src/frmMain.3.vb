@@ -344,7 +344,7 @@ Partial Public Class frmMain
                     sNotes = sNotes & Environment.NewLine
                     sNotes = sNotes & drAdditionalNotes("Note")
                 Else
-                    sNotes = drAdditionalNotes("Note")
+                    sNotes = drAdditionalNotes("Note") & ""
                 End If
             Next
 

@@ -73,7 +73,8 @@ Partial Public Class frmMain
 
 		' Command object for the source connection.
 		cmd.Connection = conSrc
-		' Open the second connection.
+		' Open the second connection, to the destination server and database on the form.
+		oraConString = Replace(Replace(SQLCLIENT_CONSTR, "[database]", txtDestDatabase.Text), "[server]", txtDestSql.Text)
 		conSrcSql.ConnectionString = oraConString
 		conSrcSql.Open()
 		destCmd.Connection = conSrcSql
@@ -151,12 +152,13 @@ Partial Public Class frmMain
 		End While
 		' Close the Oracle reader.
 		dataReader.Close()
-		' Only the command objects are disposed here; conSrc and conDest are left open for the
-		' caller.
+		' The command objects and the second connection are released here; conSrc and conDest are
+		' left open for the caller.
 		dataCmd.Dispose()
 		cmd.Dispose()
 		destCmd.Dispose()
 		docDataCmd.Dispose()
+		conSrcSql.Close()
 	End Sub
 #End Region
 #Region "MS Access-specific"
@@ -233,6 +235,7 @@ Partial Public Class frmMain
 					entryCounter = 0
 				End If
 				entryCounter += 1
+				strSort = CType(entryCounter, String)
 				dirtyField = New DirtyFieldData
 				dirtyField.DataType = ConvertedDataType.Numeric
 				dirtyField.FieldName = "Sort"
@@ -438,7 +441,7 @@ Partial Public Class frmMain
 				dirtyField.FieldName = "DocNumber"
 				dirtyField.SingleValue = docNumber
 				dirtyFields.Add(dirtyField)
-				newDocID = modConversion.GetDocID(conDest, docNumber)
+				newDocID = modConversion.GetDocID(conDest, docNumber, deptID)
 
 				' This document is linked to a grantee.
 				fieldName = "Name"

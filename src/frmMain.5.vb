@@ -197,8 +197,8 @@ Partial Public Class frmMain
                 ' codes must be made in both places.
                 If introw = 10 Then
                     strName = "Names0"
-                    ' A null name is skipped, and its type code is then never looked at.
-                    If Not IsDBNull(drNames(strName)) Then
+                    ' A null name or a null type code is skipped, as in the other columns.
+                    If Not IsDBNull(drNames(strName)) AndAlso Not IsDBNull(drNames("NameType10")) Then
 
                         ' Codes are compared as strings. A code that matches no case leaves the
                         ' name unplaced, with no log entry.
@@ -414,35 +414,35 @@ Partial Public Class frmMain
                                 End If
 
                             Case "7"
-                                If Not String.IsNullOrEmpty(strGrantor1) Then
+                                If String.IsNullOrEmpty(strGrantor1) Then
                                     strGrantor1 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor2) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor2) Then
                                     strGrantor2 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor3) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor3) Then
                                     strGrantor3 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor4) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor4) Then
                                     strGrantor4 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor5) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor5) Then
                                     strGrantor5 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor6) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor6) Then
                                     strGrantor6 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor7) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor7) Then
                                     strGrantor7 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor8) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor8) Then
                                     strGrantor8 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor9) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor9) Then
                                     strGrantor9 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor10) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor10) Then
                                     strGrantor10 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor11) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor11) Then
                                     strGrantor11 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor12) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor12) Then
                                     strGrantor12 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor13) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor13) Then
                                     strGrantor13 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor14) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor14) Then
                                     strGrantor14 = drNames(strName)
-                                ElseIf Not String.IsNullOrEmpty(strGrantor15) Then
+                                ElseIf String.IsNullOrEmpty(strGrantor15) Then
                                     strGrantor15 = drNames(strName)
                                 End If
 
@@ -767,35 +767,35 @@ Partial Public Class frmMain
                                     End If
 
                                 Case "7"
-                                    If Not String.IsNullOrEmpty(strGrantor1) Then
+                                    If String.IsNullOrEmpty(strGrantor1) Then
                                         strGrantor1 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor2) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor2) Then
                                         strGrantor2 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor3) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor3) Then
                                         strGrantor3 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor4) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor4) Then
                                         strGrantor4 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor5) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor5) Then
                                         strGrantor5 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor6) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor6) Then
                                         strGrantor6 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor7) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor7) Then
                                         strGrantor7 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor8) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor8) Then
                                         strGrantor8 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor9) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor9) Then
                                         strGrantor9 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor10) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor10) Then
                                         strGrantor10 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor11) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor11) Then
                                         strGrantor11 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor12) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor12) Then
                                         strGrantor12 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor13) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor13) Then
                                         strGrantor13 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor14) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor14) Then
                                         strGrantor14 = drNames(strName)
-                                    ElseIf Not String.IsNullOrEmpty(strGrantor15) Then
+                                    ElseIf String.IsNullOrEmpty(strGrantor15) Then
                                         strGrantor15 = drNames(strName)
                                     End If
 

@@ -1100,7 +1100,8 @@ Partial Public Class frmMain
 
         End While
 
-        ' The commands are disposed only after the loop finishes normally.
+        ' The reader and the commands are released only after the loop finishes normally.
+        myReader.Close()
         myCommand0.Dispose()
         myCommandW.Dispose()
         myCommand.Dispose()

@@ -70,7 +70,7 @@ Partial Public Class frmMain
 
             ' The full code goes into Customers.ExternalID first. Only the PartyLookup copy is cut
             ' to six characters below, so these steps must stay in this order.
-            custCode = Trim(dr("CustCode")) & ""
+            custCode = Trim(dr("CustCode") & "")
 
             UpdateStatus("Converting customer " & custName, False)
 
@@ -207,7 +207,7 @@ Partial Public Class frmMain
                     Try
                         DestCmd.ExecuteNonQuery()
                     Catch ex As Exception
-
+                        WriteLogEntry(partyInfo & "> exception occurred writing party address: " & ex.Message)
                     End Try
                 End If
             Else
@@ -371,6 +371,7 @@ Partial Public Class frmMain
 
         End While
 
+        dr.Close()
         DestCmd.Dispose()
         SourceCmd.Dispose()
     End Sub
@@ -480,6 +481,9 @@ Partial Public Class frmMain
             stringArray = stringArray & "Col16=Field16 Text" & vbNewLine
             stringArray = stringArray & "Col17=Created Text" & vbNewLine
             stringArray = stringArray & "Col18=FileName Text" & vbNewLine & vbNewLine
+            ' The text driver reads the column names and the header setting from schema.ini beside
+            ' the copy.
+            File.WriteAllText(pdfPath & "schema.ini", stringArray)
 
 
             ' The copy is made only once, so a rerun does not fail on CopyTo over an existing
@@ -493,6 +497,8 @@ Partial Public Class frmMain
 
             SourceAdapter.SelectCommand = SourceCmd
 
+            ' Each index file is read into an empty table, so earlier files' rows are not taken again.
+            dt.Clear()
             SourceAdapter.Fill(dt)
 
             For Each dr In dt.Rows
@@ -520,9 +526,10 @@ Partial Public Class frmMain
                 If Not String.IsNullOrEmpty(strDate) Then
                     'make it a real date like so: YYYY-MM-DD
                     strDate = Microsoft.VisualBasic.Left(strDate, 4) & "-" & strDate.Substring(4, 2) & "-" & Microsoft.VisualBasic.Right(strDate, 2)
-                End If
 
-                dirDate = DateValue(strDate)
+                    ' A row with no Created date keeps the previous row's folder date.
+                    dirDate = DateValue(strDate)
+                End If
                 ' The escaped backslashes are literal, so the folder is Department\yyyy\MMM\dd
                 ' with an abbreviated month name.
                 imagePath = department & "\" & Format(dirDate, "yyyy\\MMM\\dd")

@@ -222,6 +222,7 @@ Partial Public Class frmMain
             sql = 0
         End If
 
+        dr.Close()
         curCommand.Dispose()
         curCommandSQL.Dispose()
 
@@ -551,6 +552,7 @@ Partial Public Class frmMain
 
         End While
 
+        dr.Close()
         curCommand.Dispose()
         srcCommand.Dispose()
         imgCommand.Dispose()

@@ -129,6 +129,8 @@ Partial Public Class frmMain
         End While
 
         oOleDbDataReader.Close()
+        oOleDbCommand.Dispose()
+        oOleDbConnection.Close()
     End Sub
 
     Private Sub linkSaveSettings_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles linkSaveSettings.LinkClicked
@@ -220,7 +222,7 @@ Partial Public Class frmMain
 
         Me.Cursor = Cursors.WaitCursor
         ' The inputs are disabled for the whole run, so settings and Convert cannot be triggered
-        ' again mid-run. They are re-enabled only at the end.
+        ' again mid-run. They are re-enabled only at the end, also when a step fails.
         SetFormState(False)
 
         ' Append mode adds each run to the end of an existing log and creates the file if it is
@@ -228,88 +230,93 @@ Partial Public Class frmMain
         mLogFile = New FileStream(LogFolder & "log.txt", FileMode.Append)
         mLogWriter = New StreamWriter(mLogFile)
 
-        WriteLogEntry("Begin conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
+        ' A failed step ends the run, and Finally still closes the log and the connections and
+        ' gives the form back.
+        Try
+            WriteLogEntry("Begin conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]")
 
-        oOleDbConnection.ConnectionString = sConnectionString
-        oOleDbConnection.Open()
-        oOdbcConnection.Open()
+            oOleDbConnection.ConnectionString = sConnectionString
+            oOleDbConnection.Open()
+            oOdbcConnection.Open()
 
-        oDestination.Open()
+            oDestination.Open()
 
-        ' The DataController that StoreInstrument uses is pointed at the same server and database
-        ' here. This has to happen before any conversion step runs.
-        DataController.CreateConnectionString(Server, Database)
+            ' The DataController that StoreInstrument uses is pointed at the same server and database
+            ' here. This has to happen before any conversion step runs.
+            DataController.CreateConnectionString(Server, Database)
 
-        ' The steps always run in this fixed order, and each one runs only if its box is checked.
-        If chkInst.Checked Then
-            WriteLogEntry("Converting instruments...")
-            ConvertInstruments(oOleDbConnection, oDestination)
-        End If
+            ' The steps always run in this fixed order, and each one runs only if its box is checked.
+            If chkInst.Checked Then
+                WriteLogEntry("Converting instruments...")
+                ConvertInstruments(oOleDbConnection, oDestination)
+            End If
 
-        If chkSubdiv.Checked Then
-            WriteLogEntry("Converting subdivisions...")
-            ConvertCitiesAndSubs(oOdbcConnection, oDestination)
-        End If
+            If chkSubdiv.Checked Then
+                WriteLogEntry("Converting subdivisions...")
+                ConvertCitiesAndSubs(oOdbcConnection, oDestination)
+            End If
 
-        If chkDocs.Checked Then
-            WriteLogEntry("Converting documents...")
-            ConvertDocs(oOleDbConnection, oDestination)
-        End If
+            If chkDocs.Checked Then
+                WriteLogEntry("Converting documents...")
+                ConvertDocs(oOleDbConnection, oDestination)
+            End If
 
-        If chkCust.Checked Then
-            WriteLogEntry("Converting names table...")
-            ConvertNames(oOleDbConnection, oDestination)
-        End If
+            If chkCust.Checked Then
+                WriteLogEntry("Converting names table...")
+                ConvertNames(oOleDbConnection, oDestination)
+            End If
 
-        If chkLegal.Checked Then
-            WriteLogEntry("Converting legals...")
-            ConvertLegals(oOleDbConnection, oDestination)
-        End If
+            If chkLegal.Checked Then
+                WriteLogEntry("Converting legals...")
+                ConvertLegals(oOleDbConnection, oDestination)
+            End If
 
-        If chkNames.Checked Then
-            WriteLogEntry("Converting parties...")
-            ConvertParties(oOleDbConnection, oDestination)
-        End If
+            If chkNames.Checked Then
+                WriteLogEntry("Converting parties...")
+                ConvertParties(oOleDbConnection, oDestination)
+            End If
 
-        If chkPartyAddress.Checked Then
-            WriteLogEntry("Converting party adresses...")
-            ConvertPartyAddresses(oOdbcConnection, oDestination)
-        End If
+            If chkPartyAddress.Checked Then
+                WriteLogEntry("Converting party adresses...")
+                ConvertPartyAddresses(oOdbcConnection, oDestination)
+            End If
 
-        If chkRelated.Checked Then
-            WriteLogEntry("Converting related docs...")
-            ConvertRelatedDocs(oOdbcConnection, oDestination)
-        End If
+            If chkRelated.Checked Then
+                WriteLogEntry("Converting related docs...")
+                ConvertRelatedDocs(oOdbcConnection, oDestination)
+            End If
 
-        If chkParcel.Checked Then
-            WriteLogEntry("Converting assessor numbers...")
-            ConvertAssessorNumbers(oOdbcConnection, oDestination)
-        End If
+            If chkParcel.Checked Then
+                WriteLogEntry("Converting assessor numbers...")
+                ConvertAssessorNumbers(oOdbcConnection, oDestination)
+            End If
 
-        If chkImages.Checked Then
-            WriteLogEntry("Converting images...")
-            ConvertImagesGarsatra(oOleDbConnection, oDestination)
-        End If
+            If chkImages.Checked Then
+                WriteLogEntry("Converting images...")
+                ConvertImagesGarsatra(oOleDbConnection, oDestination)
+            End If
 
-        ' The two blank lines separate one run from the next in the appended log.
-        WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & _
-            Environment.NewLine & Environment.NewLine)
+            ' The two blank lines separate one run from the next in the appended log.
+            WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & _
+                Environment.NewLine & Environment.NewLine)
 
-        ' Closing the writer also closes mLogFile, so any later WriteLogEntry calls fall through
-        ' to the debug output.
-        mLogWriter.Flush()
-        mLogWriter.Close()
+            ' Force makes sure the final message is not dropped by the one-second throttle.
+            UpdateStatus("Conversion complete!", True)
+        Finally
+            ' Closing the writer also closes mLogFile, so any later WriteLogEntry calls fall through
+            ' to the debug output.
+            mLogWriter.Flush()
+            mLogWriter.Close()
 
-        ' Force makes sure the final message is not dropped by the one-second throttle.
-        UpdateStatus("Conversion complete!", True)
-        Me.Cursor = Cursors.Default
-        SetFormState(True)
-        oOleDbConnection.Close()
-        oOleDbConnection.Dispose()
-        oOdbcConnection.Close()
-        oOdbcConnection.Dispose()
-        oDestination.Close()
-        oDestination.Dispose()
+            Me.Cursor = Cursors.Default
+            SetFormState(True)
+            oOleDbConnection.Close()
+            oOleDbConnection.Dispose()
+            oOdbcConnection.Close()
+            oOdbcConnection.Dispose()
+            oDestination.Close()
+            oDestination.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -375,7 +382,7 @@ Partial Public Class frmMain
 
         While reader.Read()
             Dim GroupInstName As String
-            GroupInstName = reader("description")
+            GroupInstName = reader("description") & ""
 
             If Not String.IsNullOrEmpty(GroupInstName) Then
 
@@ -399,8 +406,8 @@ Partial Public Class frmMain
             Dim GroupInstName As String = String.Empty
             Dim dtDocType As String = String.Empty
 
-            GroupInstName = reader("description")
-            dtDocType = reader("doc_type")
+            GroupInstName = reader("description") & ""
+            dtDocType = reader("doc_type") & ""
             ' GroupID stays 0 when the description is empty or no group matches, because Val("")
             ' is 0. The link row is still inserted with group 0.
             GroupID = 0

@@ -41,20 +41,22 @@ Public Class TIFFUtility
                 picturesStored = myimage.GetFrameCount(FrameDimension.Page)
                 ' Pages run from 1 to the frame count; SelectActiveFrame is zero-based, hence i -
                 ' 1.
-                For i As Integer = 1 To picturesStored
-                    ' E.g. document "A12", page 7 gives "A12-0007.tif".
-                    newFileName = docNumber & "-" & i.ToString().PadLeft(4, "0") & ".tif"
-                    myimage.SelectActiveFrame(FrameDimension.Page, i - 1)
-                    If Not annHandler Is Nothing Then
-                        ' Runs before Save so any marks drawn land in the saved page.
-                        annHandler.Invoke(myimage, docNumber, i)
-                    End If
-                    myimage.Save(destinationPath & newFileName, imageCodec, encoderParams)
-                    frmMain.iActualPageCount = picturesStored
-                Next
-
-                ' Frees the lock FromFile holds on the source file.
-                myimage.Dispose()
+                Try
+                    For i As Integer = 1 To picturesStored
+                        ' E.g. document "A12", page 7 gives "A12-0007.tif".
+                        newFileName = docNumber & "-" & i.ToString().PadLeft(4, "0") & ".tif"
+                        myimage.SelectActiveFrame(FrameDimension.Page, i - 1)
+                        If Not annHandler Is Nothing Then
+                            ' Runs before Save so any marks drawn land in the saved page.
+                            annHandler.Invoke(myimage, docNumber, i)
+                        End If
+                        myimage.Save(destinationPath & newFileName, imageCodec, encoderParams)
+                        frmMain.iActualPageCount = picturesStored
+                    Next
+                Finally
+                    ' Frees the lock FromFile holds on the source file, also when a page fails to save.
+                    myimage.Dispose()
+                End Try
                 'kill myimage in memory
             End If
         End If
@@ -87,15 +89,17 @@ Public Class TIFFUtility
             End Try
             If Not myimage Is Nothing Then
                 picturesStored = myimage.GetFrameCount(FrameDimension.Page)
-                For i As Integer = 1 To picturesStored
-                    newFileName = docNumber & "-" & i.ToString().PadLeft(4, "0") & ".tif"
-                    myimage.SelectActiveFrame(FrameDimension.Page, i - 1)
+                Try
+                    For i As Integer = 1 To picturesStored
+                        newFileName = docNumber & "-" & i.ToString().PadLeft(4, "0") & ".tif"
+                        myimage.SelectActiveFrame(FrameDimension.Page, i - 1)
 
                         myimage.Save(destinationPath & newFileName, imageCodec, encoderParams)
                         frmMain.iActualPageCount = picturesStored
-                Next
-
-                myimage.Dispose()
+                    Next
+                Finally
+                    myimage.Dispose()
+                End Try
                 'kill myimage in memory
             End If
         End If
