@@ -73,8 +73,8 @@ Partial Public Class frmMain
 
 		' Command object for the source connection.
 		cmd.Connection = conSrc
-		' Open the second connection, to the destination server and database on the form.
-		oraConString = Replace(Replace(SQLCLIENT_CONSTR, "[database]", txtDestDatabase.Text), "[server]", txtDestSql.Text)
+		' Open the second connection, to the same database as conDest.
+		oraConString = conDest.ConnectionString
 		conSrcSql.ConnectionString = oraConString
 		conSrcSql.Open()
 		destCmd.Connection = conSrcSql
