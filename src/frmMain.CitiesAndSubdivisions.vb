@@ -16,11 +16,9 @@ Partial Public Class frmMain
         Dim dt As New DataTable
         Dim dr As OdbcDataReader
         Dim sSql As String
-        Dim s As String
         Dim sName As String
         Dim sCode As String
-        Dim sMapper As String
-        Dim sCity As String
+        Dim sSubdivisionName As String
         Dim sCityCode As String
         Dim colSubs As New Collection
 
@@ -64,20 +62,20 @@ Partial Public Class frmMain
         While dr.Read
             ' Column names in this export have no spaces, unlike the city export.
             sName = dr.Item("MunicipalityDescription") & ""
-            sCode = dr.Item("SubdivisionCode").ToString() & ""
-            sMapper = dr.Item("SubdivisionDescription") & ""
+            sCode = dr.Item("SubdivisionCode").ToString()
+            sSubdivisionName = dr.Item("SubdivisionDescription") & ""
             ' Names longer than 70 characters keep their first 70. The log shows the shortened
             ' name.
-            If sMapper.Length > 70 Then
-                sMapper = sMapper.Substring(0, 70) & ""
-                WriteLogEntry("Truncating subdivision " & sMapper)
+            If sSubdivisionName.Length > 70 Then
+                sSubdivisionName = sSubdivisionName.Substring(0, 70)
+                WriteLogEntry("Truncating subdivision " & sSubdivisionName)
             End If
             ' Cities are inserted first so this lookup by name can find them.
             iCityID = GetCityID(conDest, sName)
 
             If sCode = "" Then sCode = "UNKNOWN"
-            UpdateStatus("Converting Subdivisions " & sMapper, False)
-            sSql = "INSERT INTO Subdivisions ([CityID], [SubCode], [SubdivisionName]) VALUES (" & iCityID & ", '" & SqlSafe(sCode) & "', '" & SqlSafe(sMapper) & "')"
+            UpdateStatus("Converting Subdivisions " & sSubdivisionName, False)
+            sSql = "INSERT INTO Subdivisions ([CityID], [SubCode], [SubdivisionName]) VALUES (" & iCityID & ", '" & SqlSafe(sCode) & "', '" & SqlSafe(sSubdivisionName) & "')"
             cmdDest.CommandText = sSql
             ' A failed insert skips only that subdivision, and the loop continues.
             Try

@@ -11,7 +11,6 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
     Private mWarning As Boolean
-    Private a As DateTime
 
     ''' <summary>
     ''' Converts every row of none_INSTRUMENTS, ordered by FeeNum, into a document in the
@@ -65,7 +64,6 @@ Partial Public Class frmMain
         srcReader = srcCommand.ExecuteReader
         Dim cleanDoc As CleanedUpDocument
         Dim eventLog As EventLog
-        Dim eventLog2 As EventLog
         Dim drAdditionalNotes As DataRow
 
         Do While srcReader.Read
@@ -304,19 +302,19 @@ Partial Public Class frmMain
 
             Dim sConsiderationField As String = "InstAmount"
             Dim sConsideration As String = String.Empty
-            Dim decConsiderationField As Decimal = 0
+            Dim decConsideration As Decimal = 0
 
             If String.IsNullOrEmpty(sConsiderationField) = False Then
                 If IsDBNull(srcReader(sConsiderationField)) = False Then
                     sConsideration = Trim(CType(srcReader(sConsiderationField), String))
                     ' Val reads only leading numeric characters, so a value that does not start
                     ' with a number becomes 0.
-                    decConsiderationField = CType(Val(sConsideration & String.Empty), Decimal)
+                    decConsideration = CType(Val(sConsideration & String.Empty), Decimal)
                 End If
             End If
             dirtyItems.Add(New DirtyFieldData With {.DataType = ConvertedDataType.Numeric,
                                           .FieldName = "Consideration",
-                                          .SingleValue = decConsiderationField})
+                                          .SingleValue = decConsideration})
 
             'Get the notes
             Dim sNotesField As String = "Notes"
@@ -407,7 +405,7 @@ Partial Public Class frmMain
             decTotalFee = decFee + decRecFee + decStateFee
 
             'Create the receipt and the receipt items
-            Dim lReceiptiD As Integer = 0
+            Dim lReceiptID As Integer = 0
             Dim sReceiptNumber As String = String.Empty
 
             ' Receipts, receipt items and transactions are created only when the fee total is
@@ -434,14 +432,14 @@ Partial Public Class frmMain
                     .Amount = decTotalFee
                 End With
 
-                DataController.receipt.StoreReceipt(NewReceipt)
+                DataController.Receipt.StoreReceipt(NewReceipt)
 
                 ' IDENT_CURRENT returns the last identity generated for the table by any session.
                 ' This is the new receipt's ID only while nothing else inserts into Receipts
                 ' between the store and this query.
                 sCommand = "SELECT IDENT_CURRENT('Receipts')"
                 destCommand.CommandText = sCommand
-                lReceiptiD = CType(Val(destCommand.ExecuteScalar & ""), Integer)
+                lReceiptID = CType(Val(destCommand.ExecuteScalar & ""), Integer)
 
             End If
 
@@ -460,7 +458,7 @@ Partial Public Class frmMain
             ' validatedDate is never assigned, so DateValidated is stored as Nothing.
             Dim validatedDate As Nullable(Of Date)
 
-            Dim newdocs As Domain.Document =
+            Dim newDoc As Domain.Document =
                     New Domain.Document With {.DocNum = cleanDoc.DocNumber,
                              .DocDate = cleanDoc.DocDate,
                              .RecDateTime = CType(cleanDoc.RecordDateTime, DateTime),
@@ -468,8 +466,8 @@ Partial Public Class frmMain
                              .Consideration = cleanDoc.Consideration,
                             .Notes = cleanDoc.Notes,
                             .CreatorID = cleanDoc.UserID,
-                                 .DateCreated = CType(dtCreated, DateTime),
-                             .DateModified = CType(dtModified, DateTime),
+                                 .DateCreated = dtCreated,
+                             .DateModified = dtModified,
                              .DateReturned = cleanDoc.ReturnDate,
                              .DateValidated = validatedDate,
                              .Pages = iPages,
@@ -488,11 +486,11 @@ Partial Public Class frmMain
                              .ReceivedFrom = String.Empty,
                              .TitleNumber = String.Empty,
                              .ReleasedBy = String.Empty,
-                          .ReceiptID = lReceiptiD
+                          .ReceiptID = lReceiptID
                              }
 
-            listOfDocuments.Add(newdocs)
-            DataController.Documents.StoreDocument(newdocs)
+            listOfDocuments.Add(newDoc)
+            DataController.Documents.StoreDocument(newDoc)
 
             ' The same rule applies here. lDocId must be read right after StoreDocument, because
             ' the event logs, the DocInstruments row, the receipt item and both transactions are
@@ -540,8 +538,7 @@ Partial Public Class frmMain
                     .UserID = 1
                     .WorkStation = String.Empty
                 End With
-                eventLog2 = eventLog
-                listOfEventLogs.Add(eventLog2)
+                listOfEventLogs.Add(eventLog)
             End If
             ConversionStorage.DataController.EventLogProvider.StoreEventLogs(listOfEventLogs)
 
@@ -550,7 +547,7 @@ Partial Public Class frmMain
 
             If iInstrumentID = 0 Then
                 'Add a new instrument
-                Dim instrument = New Domain.Instrument With {.Name = sCode, .Code = sCode, .BookTypeID = 0, .Party1 = String.Empty, .Party2 = String.Empty}
+                Dim instrument = New Domain.Instrument With {.Name = sCode, .Code = sCode, .BookTypeID = Domain.InstrumentTypes.NONE, .Party1 = String.Empty, .Party2 = String.Empty}
                 DataController.Instruments.StoreInstrument(instrument)
                 iInstrumentID = GetInstIDByCode(conDest, sCode)
                 WriteLogEntry(sDocNumber & "> Instrument not found. Added new instrument using code " & sCode & " for the name and code fields.")
@@ -582,28 +579,28 @@ Partial Public Class frmMain
                 'Then add the receipt items 
                 Dim listOfReceiptItems = New List(Of ReceiptItem)
 
-                Dim newreceiptitem As ReceiptItem = New ReceiptItem With {.ReceiptID = lReceiptiD, .DocID = lDocId, .InstrumentID = iInstrumentID, .ChargeTotal = decTotalFee}
+                Dim newreceiptitem As ReceiptItem = New ReceiptItem With {.ReceiptID = lReceiptID, .DocID = lDocId, .InstrumentID = iInstrumentID, .ChargeTotal = decTotalFee}
                 listOfReceiptItems.Add(newreceiptitem)
-                DataController.receiptitem.StoreReceiptItems(listOfReceiptItems)
+                DataController.ReceiptItem.StoreReceiptItems(listOfReceiptItems)
 
                 ' The receipt item ID is read the same way, and it becomes ReceiptItemID on both
                 ' transactions below.
                 sCommand = "SELECT IDENT_CURRENT('ReceiptItems')"
                 destCommand.CommandText = sCommand
-                Dim nLastTaxID As Integer = CType(destCommand.ExecuteScalar, Integer)
+                Dim nReceiptItemID As Integer = CType(destCommand.ExecuteScalar, Integer)
 
                 Dim listOfTransactions = New List(Of Transaction)()
 
                 'Add new Receipt Transactions
-                Dim trans1 As Transaction = New Transaction With {.ReceiptID = lReceiptiD, .ReceiptItemID = nLastTaxID, .DocID = lDocId, .AccountID = 1, .Amount = decTotalFee * -1, .PaymentType = "Charge"}
+                Dim trans1 As Transaction = New Transaction With {.ReceiptID = lReceiptID, .ReceiptItemID = nReceiptItemID, .DocID = lDocId, .AccountID = 1, .Amount = decTotalFee * -1, .PaymentType = "Charge"}
 
                 listOfTransactions.Add(trans1)
 
-                trans1 = New Transaction With {.ReceiptID = lReceiptiD, .ReceiptItemID = nLastTaxID, .DocID = lDocId, .AccountID = 0, .Amount = decTotalFee, .PaymentType = "Cash"}
+                trans1 = New Transaction With {.ReceiptID = lReceiptID, .ReceiptItemID = nReceiptItemID, .DocID = lDocId, .AccountID = 0, .Amount = decTotalFee, .PaymentType = "Cash"}
 
                 listOfTransactions.Add(trans1)
 
-                DataController.transaction.StoreTransactions(listOfTransactions)
+                DataController.Transaction.StoreTransactions(listOfTransactions)
 
             End If
 

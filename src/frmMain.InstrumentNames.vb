@@ -8,38 +8,31 @@ Partial Public Class frmMain
 
     Public Sub ConvertInstrumentNames(ByVal conSrc As OleDbConnection, ByVal conDest As SqlConnection)
 
-        Dim Insert_Cmd As New OleDbCommand
-        Dim Edit_Cmd As New SqlCommand
+        Dim cmdSrc As New OleDbCommand
+        Dim cmdDest As New SqlCommand
         Dim daInstDetails As New OleDbDataAdapter
         Dim readerSrc As OleDbDataReader
         Dim tbl_InstNames As System.Data.DataTable = New DataTable()
-        Dim Pty As System.Collections.Generic.List(Of Party)
         Dim ptylist As System.Collections.Generic.List(Of Party) = New List(Of Party)
         Dim lstParties As System.Collections.Generic.List(Of Party) = New List(Of Party)
 
-        Dim nID As Integer
-        Dim pID As Integer
-        Dim sCaseNum As String
         Dim dept As String
         Dim deptId As Integer
         Dim sSQL As String
 
-        With Insert_Cmd
+        With cmdSrc
             .Connection = conSrc
         End With
 
-        With Edit_Cmd
+        With cmdDest
             .Connection = conDest
         End With
 
 
         ' Cleared on every call so a warning from an earlier run does not carry over to this one.
-        mwarning = False
+        mWarning = False
         Dim feeNum As String
         Dim docID As Integer
-        Dim inst1ID As Integer
-        Dim inst2Id As Integer
-        Dim inst3ID As Integer
 
         Dim name1 As String
         Dim name2 As String
@@ -74,18 +67,17 @@ Partial Public Class frmMain
         deptId = GetDepartmentID(conDest, dept)
 
         sSQL = "SELECT * FROM none_INST_Names"
-        With Insert_Cmd
+        With cmdSrc
             .CommandText = sSQL
         End With
-        readerSrc = Insert_Cmd.ExecuteReader()
+        readerSrc = cmdSrc.ExecuteReader()
         While readerSrc.Read() = True
 
-            'sCaseNum is the same as fee_num
             'gets values from the conDest database
             feeNum = Trim(readerSrc("FeeNum"))
             ' The lookup runs on conDest while readerSrc stays open on conSrc, so the two
             ' connections are kept separate.
-            docId = GetDocID(conDest, feeNum, deptId)
+            docID = GetDocID(conDest, feeNum, deptId)
 
             'holds the nameType_ID of the instrument name  map to tbl_name_Type
             nameType1ID = 0
@@ -119,8 +111,8 @@ Partial Public Class frmMain
         End While
 
         readerSrc.Close()
-        Insert_Cmd.Dispose()
-        Edit_Cmd.Dispose()
+        cmdSrc.Dispose()
+        cmdDest.Dispose()
 
     End Sub
 

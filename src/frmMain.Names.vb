@@ -1614,7 +1614,7 @@ Partial Public Class frmMain
 
             ' Legals are stored after the parties of the same row, with one call per row. This
             ' list is also empty when the row had no legal text.
-            ConversionStorage.DataController.legals.StoreLegals(lstLegals)
+            ConversionStorage.DataController.Legals.StoreLegals(lstLegals)
         End While
 
         ' The reader is closed after the last row. The connections stay open for the caller.

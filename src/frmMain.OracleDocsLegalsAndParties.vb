@@ -15,7 +15,7 @@ Partial Public Class frmMain
 	Public Sub ConvertOracleDocs(ByVal conSrc As DbConnection, ByVal conDest As SqlConnection)
 		Dim cmd As OdbcCommand
 		Dim dataCmd As OdbcCommand
-		Dim conSrcSql As New SqlConnection
+		Dim conDest2 As New SqlConnection
 		Dim destCmd As SqlCommand
 		Dim docDataCmd As SqlCommand
 		cmd = New OdbcCommand
@@ -23,7 +23,6 @@ Partial Public Class frmMain
 		destCmd = New SqlCommand
 		docDataCmd = New SqlCommand
 
-		Dim oraConString As String
 		Dim docCounter As Integer
 		Dim docSize As Decimal
 		Dim preserveName As String
@@ -35,8 +34,6 @@ Partial Public Class frmMain
 		Dim dataReader As OdbcDataReader
 		Dim trackingNum As String
 		Dim lastTrackNum As String
-		Dim docPageCounter As Integer
-		Dim pageID As Integer
 		Dim dataTypeTable As String
 		Dim modUserName As String
 		Dim modUserID As Integer
@@ -74,17 +71,16 @@ Partial Public Class frmMain
 		' Command object for the source connection.
 		cmd.Connection = conSrc
 		' Open the second connection, to the same database as conDest.
-		oraConString = conDest.ConnectionString
-		conSrcSql.ConnectionString = oraConString
-		conSrcSql.Open()
-		destCmd.Connection = conSrcSql
+		conDest2.ConnectionString = conDest.ConnectionString
+		conDest2.Open()
+		destCmd.Connection = conDest2
 		' Second command object for the source connection.
 		dataCmd.Connection = conSrc
 		' Command object for the destination connection.
 		docDataCmd.Connection = conDest
 
-		Dim sqlGetPath As String = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
-		docDataCmd.CommandText = sqlGetPath
+		Dim sql As String = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
+		docDataCmd.CommandText = sql
 		' The Images folder sits under the resource_path option stored in the destination
 		' database.
 		imageFilePath = docDataCmd.ExecuteScalar & "\Images\"
@@ -105,12 +101,9 @@ Partial Public Class frmMain
 		' Only documents whose format starts with application/idoc are read, skipping titles that
 		' start with TN and formats that end in MA; ORDER BY DOCUMENTID matches the cutoff
 		' comparison.
-		sqlGetPath = "SELECT" & sqlTop & " * FROM DOCUMENT WHERE DOCUMENTFORMAT LIKE 'application/idoc%' AND DOCUMENTTITLE NOT LIKE 'TN%' AND DOCUMENTFORMAT NOT LIKE '%MA' " & sqlWhere & "ORDER BY DOCUMENTID"
-		cmd.CommandText = sqlGetPath
+		sql = "SELECT" & sqlTop & " * FROM DOCUMENT WHERE DOCUMENTFORMAT LIKE 'application/idoc%' AND DOCUMENTTITLE NOT LIKE 'TN%' AND DOCUMENTFORMAT NOT LIKE '%MA' " & sqlWhere & "ORDER BY DOCUMENTID"
+		cmd.CommandText = sql
 		dataReader = cmd.ExecuteReader
-		Dim winTitle As String
-		Dim docTypeID As Integer
-		Dim docTypeComment As String
 
 		Dim oraDocData As Byte()
 		Dim fromTable As String
@@ -130,8 +123,8 @@ Partial Public Class frmMain
 
 			fromTable = String.Empty
 			' Check to see whether the data is in the DOCUMENTDATA or DOCUMENTDATA2 table.
-			sqlGetPath = "SELECT DOCUMENTDATA FROM DOCUMENTDATA WHERE DOCUMENTID = '" & SqlSafe(trackingNum) & "'"
-			dataCmd.CommandText = sqlGetPath
+			sql = "SELECT DOCUMENTDATA FROM DOCUMENTDATA WHERE DOCUMENTID = '" & SqlSafe(trackingNum) & "'"
+			dataCmd.CommandText = sql
 			oraDocData = dataCmd.ExecuteScalar
 			If oraDocData IsNot Nothing Then
 				fromTable = "DOCUMENTDATA"
@@ -140,8 +133,8 @@ Partial Public Class frmMain
 			End If
 
 			' Retrieve the data to load into the database.
-			sqlGetPath = "SELECT DOCUMENTDATA FROM " & fromTable & " WHERE DOCUMENTID = '" & SqlSafe(trackingNum) & "'"
-			dataCmd.CommandText = sqlGetPath
+			sql = "SELECT DOCUMENTDATA FROM " & fromTable & " WHERE DOCUMENTID = '" & SqlSafe(trackingNum) & "'"
+			dataCmd.CommandText = sql
 			' If neither table has a row, docData is Nothing.
 			docData = dataCmd.ExecuteScalar
 
@@ -158,7 +151,7 @@ Partial Public Class frmMain
 		cmd.Dispose()
 		destCmd.Dispose()
 		docDataCmd.Dispose()
-		conSrcSql.Close()
+		conDest2.Close()
 	End Sub
 #End Region
 #Region "MS Access-specific"
@@ -191,8 +184,8 @@ Partial Public Class frmMain
 			'				get the unplatted legals and convert them
 			'------------------------------------------------------------------------------------
 
-			Dim sqlGetPath As String = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 3 ORDER BY FeeNum, LineNumber"
-			cmd.CommandText = sqlGetPath
+			Dim sql As String = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 3 ORDER BY FeeNum, LineNumber"
+			cmd.CommandText = sql
 			dataReader = cmd.ExecuteReader
 
 			Dim entryCounter As Integer
@@ -212,7 +205,7 @@ Partial Public Class frmMain
 
 				If Not String.IsNullOrEmpty(fieldName) Then
 					If Not IsDBNull(dataReader(fieldName)) Then
-						docNumber = Trim(CType(dataReader(fieldName), String)) & String.Empty
+						docNumber = Trim(CType(dataReader(fieldName), String))
 					End If
 					dirtyField = New DirtyFieldData
 					dirtyField.DataType = ConvertedDataType.String
@@ -256,7 +249,7 @@ Partial Public Class frmMain
 
 				' Unplatted legals have no city or subdivision, so both IDs are 0 and the Name
 				' text is kept in Notes.
-				Dim thisDoc As New Legal() With {.DocID = newDocID, .CityID = cityID, .SubdivisionID = subdivisionID, _
+				Dim thisLegal As New Legal() With {.DocID = newDocID, .CityID = cityID, .SubdivisionID = subdivisionID, _
 																		.Lot = String.Empty, .Block = String.Empty, .Twp = String.Empty, .Rge = String.Empty, .Sec = String.Empty, _
 																		.Legal = String.Empty, .Notes = fieldData, .Custom1 = String.Empty, .Custom2 = String.Empty, .Custom3 = String.Empty, .LegalSort = entryCounter,
 																		.SurveyName = String.Empty, .AbstractNumber = 0, .Page = 0, .LegalCompare = 0L}
@@ -265,7 +258,7 @@ Partial Public Class frmMain
 					' A failed store is logged and the loop moves on to the next row; the flush in
 					' Finally puts each entry on disk even if a later row aborts the run.
 					Try
-						DataController.legals.StoreLegal(thisDoc)
+						DataController.Legals.StoreLegal(thisLegal)
 					Catch ex As Exception
 						WriteLogEntry(docNumber & "> exception occurred writing legal record: " & ex.Message)
 					Finally
@@ -325,8 +318,8 @@ Partial Public Class frmMain
 			'------------------------------------------------------------------------------------
 
 
-			Dim sqlGetPath As String = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 1 ORDER BY FeeNum, LineNumber"
-			cmd.CommandText = sqlGetPath
+			Dim sql As String = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 1 ORDER BY FeeNum, LineNumber"
+			cmd.CommandText = sql
 			dataReader = cmd.ExecuteReader
 
 			Dim newDocID As Integer
@@ -384,7 +377,7 @@ Partial Public Class frmMain
 				dirtyField.DataType = ConvertedDataType.Numeric
 				dirtyField.FieldName = "PartyType"
 				' Grantors are coded as 1.
-				dirtyField.SingleValue = CType(1, String)
+				dirtyField.SingleValue = "1"
 				dirtyFields.Add(dirtyField)
 
 				' The stored party takes its name, type and sort order from the cleaned result,
@@ -420,8 +413,8 @@ Partial Public Class frmMain
 
 			' GrantCode 2 selects grantees; countVal carries over from the grantor loop, so the
 			' reset below sets the first grantee's SortOrder.
-			sqlGetPath = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 2 ORDER BY FeeNum, LineNumber"
-			cmd.CommandText = sqlGetPath
+			sql = "SELECT * FROM none_INST_INDEX WHERE GrantCode = 2 ORDER BY FeeNum, LineNumber"
+			cmd.CommandText = sql
 			dataReader = cmd.ExecuteReader
 			While dataReader.Read()
 				Dim lastGranteeNum As String
@@ -471,7 +464,7 @@ Partial Public Class frmMain
 				dirtyField = New DirtyFieldData
 				dirtyField.DataType = ConvertedDataType.Numeric
 				dirtyField.FieldName = "PartyType"
-				dirtyField.SingleValue = CType(2, String)
+				dirtyField.SingleValue = "2"
 				dirtyFields.Add(dirtyField)
 
 				Dim cleanParty As CleanedUpParty = PartyTextCleaner.Clean(dirtyFields)
