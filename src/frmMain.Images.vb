@@ -18,16 +18,12 @@ Partial Public Class frmMain
     Public Sub ConvertImagesRalvonix(ByVal conSrc As System.Data.OleDb.OleDbConnection, ByVal conDest As System.Data.SqlClient.SqlConnection)
         Dim curCommand As New OleDbCommand, curCommandSQL As New SqlCommand, mAdapCopy As New OleDbDataAdapter, mDT As New DataTable, sql As String, dr As OleDbDataReader
         Dim DeptID As Integer, srcImagePath As String, DocID As Integer, mDeptName As String
-        Dim imgFolder As String, DeptPath As String, ImagePath As String, mInstrumentPageLocation As String, DestImagePath As String, imagefilename As String, x As String
-        Dim instGUID As String, docNumber, mFaceID As String
+        Dim imgFolder As String, mInstrumentPageLocation As String, DestImagePath As String, imagefilename As String
+        Dim docNumber, mFaceID As String
         Dim RecDate As DateTime, pgno As Integer
-        Dim sBook As String, sPage As String, sIndexPath As String, sTIFFPath As String, sFileName As String, sPageno As String, spostpath As String, sActrevision As String, spostfile As String
+        Dim sBook As String, sPage As String, sIndexPath As String, sPageno As String, sActrevision As String
         Dim diSrcImage As DirectoryInfo, fiSrcImage As FileInfo
-        Dim excp As Exception
-        Dim copyerr As Exception
-        Dim copyerr2 As Exception
         Dim image As Domain.Image
-        Dim storageUpdateEx As Exception
 
         curCommand.Connection = conSrc
         curCommandSQL.Connection = conDest
@@ -82,7 +78,7 @@ Partial Public Class frmMain
                 sPageno = dr("PageNo").ToString
                 ' Val turns a non-numeric page into 0. The padded text form builds the file name,
                 ' for example 7 becomes "0007".
-                pgno = CInt(Val("" & sPageno & ""))
+                pgno = CInt(Val(sPageno))
                 sPageno = sPageno.PadLeft(4, "0")
             End If
 
@@ -157,7 +153,6 @@ Partial Public Class frmMain
                                         Try
                                             System.IO.File.Copy(fiSrcImage.FullName, DestImagePath & "\" & imagefilename, True)
                                         Catch ex As Exception
-                                            copyerr = ex
                                             WriteLogEntry("Overwriting file " & imagefilename)
                                         End Try
                                     Else
@@ -171,7 +166,6 @@ Partial Public Class frmMain
                                         ' exception, which is logged as already existing.
                                         System.IO.File.Copy(fiSrcImage.FullName, DestImagePath & "\" & imagefilename)
                                     Catch ex As Exception
-                                        copyerr2 = ex
                                         WriteLogEntry(imagefilename & " image file already exists")
                                     End Try
                                 Else
@@ -180,8 +174,6 @@ Partial Public Class frmMain
                                         ' then stays in place.
                                         System.IO.File.Move(fiSrcImage.FullName, DestImagePath & "\" & imagefilename)
                                     Catch ex As Exception
-                                        Dim moveerr As Exception
-                                        moveerr = ex
                                         WriteLogEntry(imagefilename & " image file already exists")
                                     End Try
                                 End If
@@ -199,8 +191,7 @@ Partial Public Class frmMain
                                 image.PageNumber = pgno
                                 DataController.Images.StoreImage(image)
                             Catch storageEx As Exception
-                                storageUpdateEx = storageEx
-                                WriteLogEntry(imagefilename & " exception occurred working with image: " & storageUpdateEx.Message)
+                                WriteLogEntry(imagefilename & " exception occurred working with image: " & storageEx.Message)
                             End Try
 
                             Exit For
@@ -216,7 +207,7 @@ Partial Public Class frmMain
 
         Loop
 
-        If CType(chkSearch.Checked, Boolean) = True Then
+        If chkSearch.Checked Then
             sql = 1
         Else
             sql = 0
@@ -232,37 +223,29 @@ Partial Public Class frmMain
 #Region "Garsatra"
     Public Sub ConvertImagesGarsatra(ByVal conSrc As System.Data.OleDb.OleDbConnection, ByVal conDest As System.Data.SqlClient.SqlConnection)
         'Fields needed
-        Dim mDeptName As String, srcImagePath As String, imgFolder As String, ImagePath As String, destImagePath As String
-        Dim DeptID As Integer, DocID As Integer, FaceID As String, PageNum As Integer, CurInstID As Integer, DocNumber As String, QTY As Integer
-        Dim PageID As Integer, ImageID As Integer
+        Dim srcImagePath As String, imgFolder As String, ImagePath As String
+        Dim DeptID As Integer, DocID As Integer, FaceID As String, PageNum As Integer, CurInstID As Integer, QTY As Integer
+        Dim ImageID As Integer
         Dim curCommand As New SqlCommand, srcCommand As New OleDbCommand, imgCommand As New OleDbCommand
         Dim fiSourceImage As IO.FileInfo, diSourceImageDir As IO.DirectoryInfo
         Dim mAdapCopy As New OleDbDataAdapter
-        Dim diImageDir As IO.DirectoryInfo, dr As OleDbDataReader, mDT As New DataTable
-        Dim RecDate As DateTime, staticPostPath As String, instFileDir As String, sql As String, index As Integer, spostpath As String
-        Dim tiffPath As String, fileName As String, splitImagePath As String, tiffImagePath As String
+        Dim dr As OleDbDataReader, mDT As New DataTable
+        Dim RecDate As DateTime, instFileDir As String, sql As String, index As Integer, spostpath As String
+        Dim fileName As String, splitImagePath As String, tiffImagePath As String
         Dim sBook As String, sPage As String, sIndexPath As String, sInstTIFF As String, sTiffPlaceholder As String
-        Dim copyerr As Exception
-        Dim copyerr2 As Exception
         Dim TIFFUtil As New ZENRATOR.TIFFUtility
-        Dim xlsData As New ZENRATOR.ImageRedactions
+        Dim imageRedactions As New ZENRATOR.ImageRedactions
 
         Dim strCivCase As String = ""
         Dim strInstType As String = ""
-        Dim dato() As String
         Dim cont As Integer = 0
 
         '-------------------------------------------------------------------------------------------------------------------------------
 
-        Dim SQLlquery As String
-
-        Dim PageModTime As DateTime
+        Dim sqlQuery As String
 
         Dim docEx As Exception
-        Dim fiExistingImage As FileInfo
-        Dim instrumentEx As Exception
         Dim startdate As String
-        Dim mainuser As Integer
         Dim deptname As String
         Dim dep As String
 
@@ -401,7 +384,7 @@ Partial Public Class frmMain
                 curCommand.ExecuteNonQuery()
             End If
             ' The folder date is read back from the destination rather than taken from DateFiled.
-            RecDate = CDate(GetRecordDate(conDest, DocID))
+            RecDate = GetRecordDate(conDest, DocID)
             spostpath = deptname
 
             instFileDir = spostpath & "\" + Format(RecDate, "yyyy\\MMM\\dd")
@@ -425,11 +408,11 @@ Partial Public Class frmMain
 
                         sTiffPlaceholder = fiSourceImage.FullName
 
-                        Dim regEx As String = sTiffPlaceholder.Substring(0, sTiffPlaceholder.LastIndexOf("\"))
+                        Dim relativeFolder As String = sTiffPlaceholder.Substring(0, sTiffPlaceholder.LastIndexOf("\"))
                         ' splitImagePath stays empty unless the instrument image was found. Its
                         ' value decides between filing pages and logging a missing file.
                         splitImagePath = tiffImagePath
-                        regEx = regEx.Replace(srcImagePath, "")
+                        relativeFolder = relativeFolder.Replace(srcImagePath, "")
 
                         If Not (splitImagePath.EndsWith("\")) Then
                             splitImagePath = splitImagePath & "\"
@@ -441,7 +424,7 @@ Partial Public Class frmMain
                         End If
 
                         'Split MultiPage Tiff
-                        xlsData.Connection = conSrc
+                        imageRedactions.Connection = conSrc
 
                         ' Pages are expected back in SplitImages as FaceID-0001.tif,
                         ' FaceID-0002.tif and so on.
@@ -453,7 +436,7 @@ Partial Public Class frmMain
                 Next
 
                 '################################ Get list of the tiff files ##########################################################################################
-                If CType(splitImagePath & "", String) <> "" Then
+                If splitImagePath <> "" Then
 
                     diSourceImageDir = New IO.DirectoryInfo(splitImagePath)
 
@@ -469,7 +452,7 @@ Partial Public Class frmMain
                     End If
                     ' Pages are numbered from 1, so page i looks for FaceID followed by i padded
                     ' to four digits.
-                    For i = 1 To CType(QTY, Integer)
+                    For i = 1 To QTY
                         fileName = FaceID & "-" & i.ToString.PadLeft(4, "0") & ".tif"
                         PageNum = i
                         'Copy/move file
@@ -485,7 +468,6 @@ Partial Public Class frmMain
                                             Try
                                                 System.IO.File.Copy(pg.FullName, ImagePath & "\" & fileName, True)
                                             Catch ex As Exception
-                                                copyerr = ex
                                                 WriteLogEntry("Overwriting file " & fileName)
                                             End Try
                                         Else
@@ -496,7 +478,6 @@ Partial Public Class frmMain
                                         Try
                                             System.IO.File.Copy(pg.FullName, ImagePath & "\" & fileName)
                                         Catch ex As Exception
-                                            copyerr2 = ex
                                             WriteLogEntry(fileName & " image file already exists")
                                         End Try
                                     Else
@@ -506,8 +487,6 @@ Partial Public Class frmMain
                                             ' Copy modes leave them there.
                                             System.IO.File.Move(pg.FullName, ImagePath & "\" & fileName)
                                         Catch ex As Exception
-                                            Dim moveerr As Exception
-                                            moveerr = ex
                                             WriteLogEntry(fileName & " image file already exists")
                                         End Try
                                     End If
@@ -515,9 +494,9 @@ Partial Public Class frmMain
 
                                     ' An existing Images row for this document and page is kept,
                                     ' so rerunning does not duplicate records.
-                                    SQLlquery = "SELECT ImageID FROM Images WHERE DocID = " & DocID & " AND PageNumber = " & PageNum
+                                    sqlQuery = "SELECT ImageID FROM Images WHERE DocID = " & DocID & " AND PageNumber = " & PageNum
 
-                                    curCommand.CommandText = SQLlquery
+                                    curCommand.CommandText = sqlQuery
                                     ' No row gives Nothing, which Val of an empty string turns
                                     ' into 0.
                                     ImageID = CType(Val(curCommand.ExecuteScalar & ""), Integer)
@@ -525,8 +504,8 @@ Partial Public Class frmMain
                                     If ImageID = 0 Then
                                         'Insert Page records for each image
                                         If DocID > 0 Then
-                                            SQLlquery = "INSERT INTO Images ([DocID], [RelativePath], [FileName], [PageNumber]) VALUES (" & DocID & ", '" & SqlSafe(instFileDir) & "', '" & SqlSafe(fileName) & "', " & PageNum & ")"
-                                            curCommand.CommandText = SQLlquery
+                                            sqlQuery = "INSERT INTO Images ([DocID], [RelativePath], [FileName], [PageNumber]) VALUES (" & DocID & ", '" & SqlSafe(instFileDir) & "', '" & SqlSafe(fileName) & "', " & PageNum & ")"
+                                            curCommand.CommandText = sqlQuery
                                             curCommand.ExecuteNonQuery()
                                         Else
                                             WriteLogEntry("No document found for file " & pg.FullName)

@@ -54,13 +54,13 @@ Partial Public Class frmMain
             ' as "123A" yields 123. A doc_no of 0 makes the parent queries below look for doc_no =
             ' 0.
             Dim doc_no As Integer = Val(myReader("doc_no") & "")
-            Dim slsaleDocNumber As String = String.Empty
+            Dim userDocNumber As String = String.Empty
             ' The outer test is on the column name literal, which is never empty, so only the
             ' IsDBNull test decides. A null value leaves the field as an empty string. This
             ' pattern repeats for every reader field below.
             If Not String.IsNullOrEmpty("user_doc_no") Then
                 If Not IsDBNull(myReader("user_doc_no")) Then
-                    slsaleDocNumber = Trim(myReader("user_doc_no"))
+                    userDocNumber = Trim(myReader("user_doc_no"))
                 End If
             End If
 
@@ -71,7 +71,7 @@ Partial Public Class frmMain
             With myItem
                 .DataType = ConvertedDataType.String
                 .FieldName = "DocNumber"
-                .SingleValue = slsaleDocNumber
+                .SingleValue = userDocNumber
             End With
             myDirtyData0.Add(myItem)
 
@@ -258,7 +258,7 @@ Partial Public Class frmMain
 
             ' The status shows the raw user_doc_no, which is blank when the DOC join found
             ' nothing.
-            UpdateStatus("Converting marriage license " & slsaleDocNumber, False)
+            UpdateStatus("Converting marriage license " & userDocNumber, False)
 
             Dim myMarriageLicense = MarriageLicenseTextCleaner.Clean(myDirtyData0)
 
@@ -313,18 +313,17 @@ Partial Public Class frmMain
 
             '' Bride Data ...
             'Bride: Residence County
-            Dim BridePlaceBirth As String = String.Empty
-            ' Despite the variable name, this carries the bride's residence county.
+            Dim BrideResCounty As String = String.Empty
             If Not String.IsNullOrEmpty("Bride: Residence County") Then
                 If Not IsDBNull(myReader("Bride: Residence County")) Then
-                    BridePlaceBirth = Trim(myReader("Bride: Residence County"))
+                    BrideResCounty = Trim(myReader("Bride: Residence County"))
                 End If
             End If
             myItem = New DirtyFieldData()
             With myItem
                 .DataType = ConvertedDataType.String
                 .FieldName = "ResidenceCounty"
-                .SingleValue = BridePlaceBirth
+                .SingleValue = BrideResCounty
             End With
             myBridePartyData.Add(myItem)
 
@@ -696,17 +695,17 @@ Partial Public Class frmMain
             '' Groom Data ...
 
             '#8.7  Residence County
-            Dim GroomresCounty As String = String.Empty
+            Dim GroomResCounty As String = String.Empty
             If Not String.IsNullOrEmpty("Groom: Residence County") Then
                 If Not IsDBNull(myReader("Groom: Residence County")) Then
-                    GroomresCounty = Trim(myReader("Groom: Residence County"))
+                    GroomResCounty = Trim(myReader("Groom: Residence County"))
                 End If
             End If
             myItem = New DirtyFieldData()
             With myItem
                 .DataType = ConvertedDataType.String
                 .FieldName = "ResidenceCounty"
-                .SingleValue = GroomresCounty
+                .SingleValue = GroomResCounty
             End With
             myGroomPartyData.Add(myItem)
 

@@ -26,7 +26,6 @@ Partial Public Class frmMain
         Dim dr As OdbcDataReader
 
         Dim zip As String
-        Dim zipdigits() As String
 
         Dim custCode As String
         Dim custName As String
@@ -34,7 +33,6 @@ Partial Public Class frmMain
         Dim address2 As String
         Dim city As String
         Dim state As String
-        Dim partyID As Integer 'var to hold id from attempt to get party
 
         sql = "SELECT * FROM rcabr.txt"
 
@@ -116,13 +114,12 @@ Partial Public Class frmMain
         Dim rtVal As Double
         Dim dt As New DataTable
 
-        Dim custName As String
         Dim address1 As String
         Dim address2 As String
         Dim city As String
         Dim state As String
         Dim zip As String
-        Dim partyInfo As String
+        Dim docNumber As String
         Dim partyID As Integer
 
         Dim DocID As Integer
@@ -139,17 +136,17 @@ Partial Public Class frmMain
         dr = SourceCmd.ExecuteReader()
 
         While dr.Read()
-            partyInfo = dr("DocNumber") & ""
+            docNumber = dr("DocNumber") & ""
 
             ' Numeric document numbers go through Val so leading zeros drop. For example, "000123"
             ' becomes "123" and matches the same key as "123". Non-numeric numbers are kept as
             ' read.
-            If IsNumeric(partyInfo) Then
-                rtVal = Val(partyInfo & "")
-                partyInfo = rtVal.ToString
+            If IsNumeric(docNumber) Then
+                rtVal = Val(docNumber & "")
+                docNumber = rtVal.ToString
             End If
 
-            DocID = GetDocID(conDest, partyInfo)
+            DocID = GetDocID(conDest, docNumber)
             ' Val of an empty or non-numeric field gives 0.
             gflag = Val(dr("GFlag") & "")
             grec = Val(dr("GRec") & "")
@@ -193,7 +190,7 @@ Partial Public Class frmMain
                 End If
             End If
 
-            UpdateStatus("Converting party addresses for doc " & partyInfo, False)
+            UpdateStatus("Converting party addresses for doc " & docNumber, False)
 
             ' Nothing for an Integer is 0, so this test means a nonzero party ID was found. A zero
             ' ID is only logged.
@@ -207,11 +204,11 @@ Partial Public Class frmMain
                     Try
                         DestCmd.ExecuteNonQuery()
                     Catch ex As Exception
-                        WriteLogEntry(partyInfo & "> exception occurred writing party address: " & ex.Message)
+                        WriteLogEntry(docNumber & "> exception occurred writing party address: " & ex.Message)
                     End Try
                 End If
             Else
-                WriteLogEntry("Document " & partyInfo & " had no grantee in Document Pro.")
+                WriteLogEntry("Document " & docNumber & " had no grantee in Document Pro.")
             End If
 
         End While
@@ -234,13 +231,10 @@ Partial Public Class frmMain
         Dim dr As Odbc.OdbcDataReader
         Dim rtVal As Double
         Dim dt As New DataTable
-        Dim BK As String
-        Dim PG As String
 
         Dim DocID As Integer
         Dim relatedDocID As Integer
         Dim relatedDocNumber As String
-        Dim partialRelease As Integer
         Dim DocNumber As String
 
 
@@ -276,8 +270,8 @@ Partial Public Class frmMain
 
             'if the related doc is a full number and exists in the system, then don't use the inst_info.
 
-            DocID = GetDocID(conDest, DocNumber) & ""
-            relatedDocID = GetDocID(conDest, relatedDocNumber) & ""
+            DocID = GetDocID(conDest, DocNumber)
+            relatedDocID = GetDocID(conDest, relatedDocNumber)
 
             ' When the related number resolves to an ID above zero, the text number is blanked so
             ' the row carries only the ID link.
@@ -381,7 +375,6 @@ Partial Public Class frmMain
     ''' renamed DocNumber-NNNN.tif and recorded as an Image.
     ''' </summary>
     Public Sub ConvertImagesQuateVex(ByVal conSrc As OdbcConnection, ByVal conDest As SqlConnection)
-        Dim sql As String
         Dim SourceCmd As New Odbc.OdbcCommand
         Dim DestCmd As New SqlCommand
 
@@ -390,7 +383,7 @@ Partial Public Class frmMain
         Dim imgDir As DirectoryInfo
         Dim tifDir As DirectoryInfo
         Dim srcFile As FileInfo
-        Dim pdfPath As String
+        Dim srcImagePath As String
 
         Dim dt As New DataTable
 
@@ -400,18 +393,15 @@ Partial Public Class frmMain
 
         Dim DocID As Integer, DepartmentID As Integer
 
-        Dim department As String, stringTableName As String
+        Dim department As String, pageFileName As String
         Dim docNumber As String, previousDocNumber As String
         Dim paddedID As String
         Dim pageNumber As Integer
         Dim imgName As String
-        Dim imageName As String
-        Dim bookPage As String
         Dim commandText As String
 
-        Dim resourcePath As String
         Dim root As String
-        Dim strRemove As String
+        Dim txtFileName As String
         Dim dirDate As DateTime
         Dim strDate As String
         Dim dirName As String
@@ -420,11 +410,11 @@ Partial Public Class frmMain
 
         Dim docImportFilePath As String
 
-        Dim stringArray As String
+        Dim schemaIni As String
 
-        pdfPath = txtSrcImages.Text
-        If Not pdfPath.EndsWith("\") Then
-            pdfPath = pdfPath & "\"
+        srcImagePath = txtSrcImages.Text
+        If Not srcImagePath.EndsWith("\") Then
+            srcImagePath = srcImagePath & "\"
         End If
 
         'select resource path from db
@@ -445,7 +435,7 @@ Partial Public Class frmMain
         DepartmentID = GetDepartmentID(conDest, department)
 
         'DB import image file creator
-        imgDir = New DirectoryInfo(pdfPath)
+        imgDir = New DirectoryInfo(srcImagePath)
 
         ' Each *.000 file is a comma-delimited page index. It is copied beside itself with a .txt
         ' extension so it can be read as a table through the ODBC source.
@@ -453,46 +443,46 @@ Partial Public Class frmMain
 
             docImportFilePath = imgDir.FullName
 
-            strRemove = srcFile.Name
+            txtFileName = srcFile.Name
             ' The name is cut at the first dot. "batch.000" becomes "batch.txt", and "a.b.000"
             ' becomes "a.txt".
-            strRemove = Microsoft.VisualBasic.Left(strRemove, strRemove.IndexOf(".") + 1) & "txt"
+            txtFileName = Microsoft.VisualBasic.Left(txtFileName, txtFileName.IndexOf(".") + 1) & "txt"
 
 
-            stringArray = "[" & strRemove & "]" & vbNewLine
-            stringArray = stringArray & "Format=Delimited(,)" & vbNewLine
-            stringArray = stringArray & "TextDelimiter=" & Chr(34) & "" & vbNewLine
-            stringArray = stringArray & "ColNameHeader=False" & vbNewLine
-            stringArray = stringArray & "Col1=Field1 Text" & vbNewLine
-            stringArray = stringArray & "Col2=Field2 Text" & vbNewLine
-            stringArray = stringArray & "Col3=DocNumber Text" & vbNewLine
-            stringArray = stringArray & "Col4=Field4 Text" & vbNewLine
-            stringArray = stringArray & "Col5=Book Text" & vbNewLine
-            stringArray = stringArray & "Col6=Field6 Text" & vbNewLine
-            stringArray = stringArray & "Col7=Page Text" & vbNewLine
-            stringArray = stringArray & "Col8=Field8 Text" & vbNewLine
-            stringArray = stringArray & "Col9=Field9 Text" & vbNewLine
-            stringArray = stringArray & "Col10=Field10 Text" & vbNewLine
-            stringArray = stringArray & "Col11=Field11 Text" & vbNewLine
-            stringArray = stringArray & "Col12=Field12 Text" & vbNewLine
-            stringArray = stringArray & "Col13=Field13 Text" & vbNewLine
-            stringArray = stringArray & "Col14=Field14 Text" & vbNewLine
-            stringArray = stringArray & "Col15=Field15 Text" & vbNewLine
-            stringArray = stringArray & "Col16=Field16 Text" & vbNewLine
-            stringArray = stringArray & "Col17=Created Text" & vbNewLine
-            stringArray = stringArray & "Col18=FileName Text" & vbNewLine & vbNewLine
+            schemaIni = "[" & txtFileName & "]" & vbNewLine
+            schemaIni = schemaIni & "Format=Delimited(,)" & vbNewLine
+            schemaIni = schemaIni & "TextDelimiter=" & Chr(34) & "" & vbNewLine
+            schemaIni = schemaIni & "ColNameHeader=False" & vbNewLine
+            schemaIni = schemaIni & "Col1=Field1 Text" & vbNewLine
+            schemaIni = schemaIni & "Col2=Field2 Text" & vbNewLine
+            schemaIni = schemaIni & "Col3=DocNumber Text" & vbNewLine
+            schemaIni = schemaIni & "Col4=Field4 Text" & vbNewLine
+            schemaIni = schemaIni & "Col5=Book Text" & vbNewLine
+            schemaIni = schemaIni & "Col6=Field6 Text" & vbNewLine
+            schemaIni = schemaIni & "Col7=Page Text" & vbNewLine
+            schemaIni = schemaIni & "Col8=Field8 Text" & vbNewLine
+            schemaIni = schemaIni & "Col9=Field9 Text" & vbNewLine
+            schemaIni = schemaIni & "Col10=Field10 Text" & vbNewLine
+            schemaIni = schemaIni & "Col11=Field11 Text" & vbNewLine
+            schemaIni = schemaIni & "Col12=Field12 Text" & vbNewLine
+            schemaIni = schemaIni & "Col13=Field13 Text" & vbNewLine
+            schemaIni = schemaIni & "Col14=Field14 Text" & vbNewLine
+            schemaIni = schemaIni & "Col15=Field15 Text" & vbNewLine
+            schemaIni = schemaIni & "Col16=Field16 Text" & vbNewLine
+            schemaIni = schemaIni & "Col17=Created Text" & vbNewLine
+            schemaIni = schemaIni & "Col18=FileName Text" & vbNewLine & vbNewLine
             ' The text driver reads the column names and the header setting from schema.ini beside
             ' the copy.
-            File.WriteAllText(pdfPath & "schema.ini", stringArray)
+            File.WriteAllText(srcImagePath & "schema.ini", schemaIni)
 
 
             ' The copy is made only once, so a rerun does not fail on CopyTo over an existing
             ' file.
-            If Not File.Exists(pdfPath & "\" & strRemove) Then
-                srcFile.CopyTo(pdfPath & "\" & strRemove)
+            If Not File.Exists(srcImagePath & "\" & txtFileName) Then
+                srcFile.CopyTo(srcImagePath & "\" & txtFileName)
             End If
 
-            commandText = "SELECT * FROM " & strRemove & ""
+            commandText = "SELECT * FROM " & txtFileName
             SourceCmd.CommandText = commandText
 
             SourceAdapter.SelectCommand = SourceCmd
@@ -503,7 +493,7 @@ Partial Public Class frmMain
 
             For Each dr In dt.Rows
 
-                stringTableName = dr("FileName")
+                pageFileName = dr("FileName")
                 docNumber = dr("DocNumber")
                 ' Page numbers restart whenever the document number changes. A document's rows
                 ' must therefore be consecutive in the index, and pages follow row order.
@@ -545,7 +535,7 @@ Partial Public Class frmMain
 
                     UpdateStatus("Converting images for document " & docNumber, False)
 
-                    If img.Name = stringTableName Then
+                    If img.Name = pageFileName Then
                         'move image to appropriate directory
                         Try
                             ' The move happens before the record is stored. If the move fails, for
@@ -558,9 +548,7 @@ Partial Public Class frmMain
                             appImg.FileName = imgName
                             appImg.PageNumber = pageNumber
 
-
-                            Dim di = appImg
-                            ConversionStorage.DataController.Images.StoreImage(di)
+                            ConversionStorage.DataController.Images.StoreImage(appImg)
                         Catch ex As Exception
                             WriteLogEntry(imgName & " exception occurred working with image: " & ex.Message)
                         End Try

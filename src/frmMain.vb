@@ -54,7 +54,7 @@ Partial Public Class frmMain
         ' their time repainting. For example, after an update at 10:00:00.0, calls at 10:00:00.4
         ' and 10:00:00.9 are dropped and a call at 10:00:01.0 is shown. DoEvents lets the label
         ' repaint while the conversion runs on the UI thread.
-        If CDate(p_dtLastStatus.AddSeconds(1)) <= Now Or Force = True Then
+        If p_dtLastStatus.AddSeconds(1) <= Now Or Force = True Then
             lblStatus.Text = Message
             Application.DoEvents()
             p_dtLastStatus = Now
